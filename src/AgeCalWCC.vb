@@ -136,10 +136,7 @@ Public Class AgeCalWCC
     ''' This reads the posted text boxes, not the Name and DOB properties.
     ''' </summary>
     Private Sub btnResult_Click(ByVal obj As Object, ByVal e As EventArgs)
-        Dim strAgeCal As String
-
-        strAgeCal = AgeCalFun(txtName.Text, txtDOB.Text)
-        lblResult.Text = strAgeCal
+        lblResult.Text = AgeCalFun(txtName.Text, txtDOB.Text)
 
     End Sub
     Private Function AgeCalFun(ByVal Name As String, ByVal DOB As String) As String
